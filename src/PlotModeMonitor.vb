@@ -31,7 +31,7 @@ Module PlotModeMonitor
         AddHandler tickTimer.Tick, AddressOf RunCommand
     End Sub
 
-    Private Sub RunCommand()
+    Private Sub RunCommand(sender As Object, e As EventArgs)
         ' Disposing the timer on its first tick makes each handler run only once.
         tickTimer.Dispose()
 
@@ -48,7 +48,7 @@ Module PlotModeMonitor
         AddHandler tickTimer.Tick, AddressOf ReadResults
     End Sub
 
-    Private Sub ReadResults()
+    Private Sub ReadResults(sender As Object, e As EventArgs)
         Dim k As New List(Of String)
         Dim l As String
         Dim m As String

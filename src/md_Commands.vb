@@ -1,11 +1,22 @@
 Imports CadApp = Bricscad.ApplicationServices.Application
 
 Class PluginStartup
+    Implements Teigha.Runtime.IExtensionApplication
 
     Sub New()
     End Sub
 
     Shared Sub Placeholder()
+    End Sub
+
+    ''' <summary>
+    ''' The host calls this when it loads the plug-in.
+    ''' </summary>
+    Sub Initialize() Implements Teigha.Runtime.IExtensionApplication.Initialize
+        ActivateLicense()
+    End Sub
+
+    Sub Terminate() Implements Teigha.Runtime.IExtensionApplication.Terminate
     End Sub
 
     ''' <summary>
