@@ -8,10 +8,10 @@ Namespace Teigha.Runtime
     Public Class CommandMethodAttribute
         Inherits Attribute
 
-        Public ReadOnly GroupName As String, GlobalName As String, Flags As CommandFlags
+        Public ReadOnly GlobalName As String
 
         Public Sub New(groupName As String, globalName As String, flags As CommandFlags)
-            Me.GroupName = groupName : Me.GlobalName = globalName : Me.Flags = flags
+            Me.GlobalName = globalName
         End Sub
 
     End Class
