@@ -86,8 +86,8 @@ Module CadUtilities
     ''' </summary>
     Function OverlayImage(baseImage As Drawing.Image, overlay As Drawing.Image) As Drawing.Image
 
-        Dim result As New Bitmap(baseImage.Width, baseImage.Height)
-        Dim overlayBitmap As New Bitmap(overlay.Width, overlay.Height)
+        Dim result As Bitmap
+        Dim overlayBitmap As Bitmap
         ' result refers to baseImage itself, so the overlay is written into the image passed in,
         ' and that same object is returned.
         result = baseImage
@@ -275,13 +275,13 @@ Module CadUtilities
     End Function
 
     ''' <summary>
-    ''' The unit system variable selects metric (0) or the other unit set here. These labels must
+    ''' The unit system variable selects metric (1) or the other unit set here. These labels must
     ''' match FormatLineWeight's output exactly, because the dialog preselects by that text and
     ''' ParseLineWeight maps the chosen text back.
     ''' </summary>
     Public Function GetLineWeightLabels(Optional forLayer As Boolean = True) As String()
 
-        If CadApp.GetSystemVariable(StringDecoding.StringDecoder.GetString49()) = 0 Then
+        If CadApp.GetSystemVariable(StringDecoding.StringDecoder.GetString49()) = 1 Then
 
             If forLayer = True Then
 

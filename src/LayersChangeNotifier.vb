@@ -71,6 +71,7 @@ Public Class LayersChangeNotifier
         End If
 
         Try
+            RemoveHandler Application.BeginQuit, AddressOf LayersChangeNotifier_BeginQuit
             RemoveHandler Application.SystemVariableChanged, AddressOf Application_SystemVariableChanged
             RemoveHandler Application.DocumentManager.DocumentActivated, AddressOf Application_DocumentActivated
             RemoveHandler Application.DocumentManager.DocumentToBeDestroyed, AddressOf Application_DocumentToBeDestroyed

@@ -73,7 +73,7 @@ Public Class Commands
 
         If str IsNot Nothing Then
 
-            If Double.TryParse(str.ToString.Substring(0, 4), ver) Then
+            If Double.TryParse(str.ToString.Substring(0, 4), Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, ver) Then
 
                 If ver <= maxversion Then valid = True
 

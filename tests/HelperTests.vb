@@ -87,6 +87,11 @@ Public Class HelperTests
     Public Sub LineWeights_LabelsFormatAndParse()
         Assert.Equal(25, GetLineWeightLabels().Length)
         Assert.Equal(27, GetLineWeightLabels(False).Length)
+        ' The labels follow the unit that FormatLineWeight writes: metric at 1, the other unit at 0.
+        Application.SetSystemVariable(StringDecoder.GetString49(), 1)
+        Assert.Equal(StringDecoder.GetString51(), GetLineWeightLabels()(1))
+        Application.SetSystemVariable(StringDecoder.GetString49(), 0)
+        Assert.Equal(StringDecoder.GetString77(), GetLineWeightLabels()(1))
         For Each weight In {LineWeight.ByLayer, LineWeight.ByBlock, LineWeight.ByLineWeightDefault}
             Assert.Equal(weight, ParseLineWeight(FormatLineWeight(weight)))
         Next

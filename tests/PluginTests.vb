@@ -29,7 +29,14 @@ Public Class PluginTests
     <InlineData(Nothing, False)>
     Public Sub ValidCadVersion_ReadsTheVersionVariable(version As String, valid As Boolean)
         Application.SetSystemVariable(StringDecoder.GetString119(), version)
-        Assert.Equal(valid, Commands.ValidCadVersion(25))
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+        ' A comma decimal separator must not turn "24.1" into 241.
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Assert.Equal(valid, Commands.ValidCadVersion(25))
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
     End Sub
 
     <Fact>
