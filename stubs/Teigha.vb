@@ -369,10 +369,6 @@ Namespace Teigha.DatabaseServices
             Return Records.Where(Function(r) Not r.IsErased)
         End Function
 
-        Public Function Has(name As String) As Boolean
-            Return Live.Any(Function(r) String.Equals(r.Name, name, StringComparison.OrdinalIgnoreCase))
-        End Function
-
         Default Public ReadOnly Property Item(name As String) As ObjectId
             Get
                 Return Live.First(Function(r) String.Equals(r.Name, name, StringComparison.OrdinalIgnoreCase)).ObjectId
