@@ -3,12 +3,6 @@ Imports CadApp = Bricscad.ApplicationServices.Application
 Class PluginStartup
     Implements Teigha.Runtime.IExtensionApplication
 
-    Sub New()
-    End Sub
-
-    Shared Sub Placeholder()
-    End Sub
-
     ''' <summary>
     ''' The host calls this when it loads the plug-in.
     ''' </summary>
@@ -103,7 +97,7 @@ Public Class Commands
 
                     ' The palette and its control are built once and then reused. Each later call
                     ' only toggles visibility.
-                    If Palette = Nothing Then
+                    If Palette Is Nothing Then
 
                         Palette = New Bricscad.Windows.PaletteSet(StringDecoding.StringDecoder.GetString121(), New System.Guid(StringDecoding.StringDecoder.GetString122()))
 
@@ -117,13 +111,11 @@ Public Class Commands
                     ' licensed result.
                     ucLayers.Panel1.Visible = JTBW_License.Licensed(False, False, True) <> LicensedResult
 
-                    ' Width comes from the saved setting with a minimum of 400, and the height is
-                    ' fixed at 800.
-                    Dim sz As New Size(Math.Max(400, My.Settings.FormWidth), 800)
-
                     ucLayers.Enabled = True
 
-                    Palette.Size = sz
+                    ' Width comes from the saved setting with a minimum of 400, and the height is
+                    ' fixed at 800.
+                    Palette.Size = New Size(Math.Max(400, My.Settings.FormWidth), 800)
 
                     ' Started only when the palette goes from hidden to shown.
                     If Palette.Visible = False Then PlotModeMonitor.Start()

@@ -206,14 +206,6 @@ Namespace Bricscad.Windows
             End Set
         End Property
 
-        Public Shared Operator =(a As PaletteSet, b As PaletteSet) As Boolean
-            Return a Is b
-        End Operator
-
-        Public Shared Operator <>(a As PaletteSet, b As PaletteSet) As Boolean
-            Return a IsNot b
-        End Operator
-
     End Class
 
 End Namespace
