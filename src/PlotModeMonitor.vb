@@ -17,9 +17,7 @@ Module PlotModeMonitor
         ' A drawing that already uses named plot styles is left untouched, and ResultLines keeps
         ' its previous value.
         If ThisDatabase.PlotStyleMode Then Exit Sub
-        Dim t As Transaction = NewTrans(Nothing)
-
-        Using t
+        Using t As Transaction = NewTrans(Nothing)
             savedVariableValue = CInt(Application.GetSystemVariable(GetString124()))
             Application.SetSystemVariable(GetString124(), 1)
             t.Commit()
@@ -35,9 +33,7 @@ Module PlotModeMonitor
         ' Disposing the timer on its first tick makes each handler run only once.
         tickTimer.Dispose()
 
-        Dim t As Transaction = NewTrans(Nothing)
-
-        Using t
+        Using t As Transaction = NewTrans(Nothing)
             ThisDocument.SendStringToExecute(GetString125(), False, False, False)
             t.Commit()
         End Using
@@ -49,35 +45,32 @@ Module PlotModeMonitor
     End Sub
 
     Private Sub ReadResults(sender As Object, e As EventArgs)
-        Dim k As New List(Of String)
-        Dim l As String
-        Dim m As String
-        Dim n As String
+        Dim lines As New List(Of String)
 
         tickTimer.Dispose()
-        l = IO.Path.GetTempFileName()
-        m = CStr(Application.GetSystemVariable(GetString126()))
-        My.Computer.FileSystem.CopyFile(m, l, True)
-        n = FileIO.FileSystem.ReadAllText(l)
-        FileIO.FileSystem.DeleteFile(l)
+        Dim tempFile As String = IO.Path.GetTempFileName()
+        Dim logFile As String = CStr(Application.GetSystemVariable(GetString126()))
+        My.Computer.FileSystem.CopyFile(logFile, tempFile, True)
+        Dim logText As String = FileIO.FileSystem.ReadAllText(tempFile)
+        FileIO.FileSystem.DeleteFile(tempFile)
 
-        If n Like GetString127() Then
+        If logText Like GetString127() Then
             ' Keeps only the text after the last marker, so older runs in the log are ignored.
-            n = n.Split(New String() {GetString128()}, StringSplitOptions.None)(n.Split(New String() {GetString128()}, StringSplitOptions.None).Length - 1)
+            logText = logText.Split(New String() {GetString128()}, StringSplitOptions.None)(logText.Split(New String() {GetString128()}, StringSplitOptions.None).Length - 1)
 
             ' Splits on CR alone; the LF left at each line start is removed by Trim.
-            For Each x As String In n.Split(CChar(vbCr))
+            For Each line As String In logText.Split(CChar(vbCr))
 
-                If x Like GetString129() Then Continue For
-                If x Like GetString130() Then Exit For
+                If line Like GetString129() Then Continue For
+                If line Like GetString130() Then Exit For
 
-                k.Add(x.Trim())
+                lines.Add(line.Trim())
             Next
         End If
 
         Application.SetSystemVariable(GetString124(), savedVariableValue)
         ' Empty when the log does not match the pattern.
-        ResultLines = k.ToArray
+        ResultLines = lines.ToArray
     End Sub
 
 End Module
