@@ -86,12 +86,10 @@ Module CadUtilities
     ''' </summary>
     Function OverlayImage(baseImage As Drawing.Image, overlay As Drawing.Image) As Drawing.Image
 
-        Dim result As Bitmap
-        Dim overlayBitmap As Bitmap
         ' result refers to baseImage itself, so the overlay is written into the image passed in,
         ' and that same object is returned.
-        result = baseImage
-        overlayBitmap = overlay
+        Dim result As Bitmap = baseImage
+        Dim overlayBitmap As Bitmap = overlay
 
         For x = 0 To baseImage.Width - 1
 
@@ -157,7 +155,7 @@ Module CadUtilities
         Dim ids As New Teigha.DatabaseServices.ObjectIdCollection
         ids.Add(CType(CallByName(item, StringDecoding.StringDecoder.GetString46(), CallType.Get), Teigha.DatabaseServices.ObjectId))
         JTBW_AutoCAD.Commons1.ThisDatabase.Purge(ids)
-        Return If(ids.Count = 1, True, False)
+        Return ids.Count = 1
 
     End Function
 
@@ -237,16 +235,15 @@ Module CadUtilities
     End Function
 
     ''' <summary>
-    ''' Falls back to the active document. With no document, the Nothing returned becomes 0 for
-    ''' Integer.
+    ''' Falls back to the active document. With no document it returns 0.
     ''' </summary>
     Function CountLayers(Optional document As Bricscad.ApplicationServices.Document = Nothing) As Integer
 
         If document Is Nothing Then document = JTBW_AutoCAD.Commons1.ThisDocument
 
-        If document Is Nothing Then Return Nothing
+        If document Is Nothing Then Return 0
 
-        Dim layerCount As Integer = Nothing
+        Dim layerCount As Integer
 
         Using trans As Teigha.DatabaseServices.Transaction = JTBW_AutoCAD.Commons1.NewTrans(Nothing)
 
@@ -256,7 +253,7 @@ Module CadUtilities
 
                 For Each layerId As Teigha.DatabaseServices.ObjectId In layerTable
 
-                    Dim layer = layerId.GetObject(OpenMode.ForRead)
+                    layerId.GetObject(OpenMode.ForRead)
 
                     layerCount += 1
 
@@ -544,7 +541,7 @@ Module CadUtilities
 
                             Return Teigha.DatabaseServices.LineWeight.LineWeight013
 
-                        Case 6.0
+                        Case 6
 
                             Return Teigha.DatabaseServices.LineWeight.LineWeight015
 
@@ -638,7 +635,7 @@ Module CadUtilities
     ''' </summary>
     Public Function ShowLineWeightDialog(currentWeight As Teigha.DatabaseServices.LineWeight, ByRef newWeight As Teigha.DatabaseServices.LineWeight, Optional forLayer As Boolean = True) As DialogResult
 
-        Dim labels() As String = {}
+        Dim labels() As String
 
         Dim dialog As New Toolbox.SelectObjectsDialog
 
