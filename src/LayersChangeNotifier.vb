@@ -63,7 +63,7 @@ Public Class LayersChangeNotifier
             End If
             Try
                 RemoveHandler dbMyDoc.ObjectAppended, AddressOf dbMyDoc_ObjectAppended
-                RemoveHandler dbMyDoc.ObjectUnappended, AddressOf dbMyDoc_ObjectRemoved
+                RemoveHandler dbMyDoc.ObjectUnappended, AddressOf dbMyDoc_ObjectUnappended
                 RemoveHandler dbMyDoc.ObjectErased, AddressOf dbMyDoc_ObjectErased
             Catch ex As System.Exception
 
@@ -114,7 +114,7 @@ Public Class LayersChangeNotifier
             If docMyDoc IsNot Nothing Then
                 AddHandler Application.SystemVariableChanged, AddressOf Application_SystemVariableChanged
                 AddHandler dbMyDoc.ObjectAppended, AddressOf dbMyDoc_ObjectAppended
-                AddHandler dbMyDoc.ObjectUnappended, AddressOf dbMyDoc_ObjectRemoved
+                AddHandler dbMyDoc.ObjectUnappended, AddressOf dbMyDoc_ObjectUnappended
                 AddHandler dbMyDoc.ObjectErased, AddressOf dbMyDoc_ObjectErased
                 Using tr = NewTrans()
                     Dim myLayerTable As LayerTable = tr.GetObject(ThisDatabase().LayerTableId, OpenMode.ForRead)
@@ -162,7 +162,7 @@ Public Class LayersChangeNotifier
     Private Sub Application_SystemVariableChanged(sender As Object, e As Bricscad.ApplicationServices.SystemVariableChangedEventArgs)
         If e.Name = StringDecoder.GetString31() Then
             LogDebug(StringDecoder.GetString32())
-            NotifyClayerChange(Nothing, Nothing, Nothing, True)
+            NotifyLayerChange(Nothing, Nothing, Nothing, True)
         End If
     End Sub
 
@@ -207,9 +207,9 @@ Public Class LayersChangeNotifier
             LogDebug(StringDecoder.GetString35())
             ' An unerase, where Erased is False, is reported as an added layer.
             If e.Erased Then
-                NotifyClayerChange(Nothing, myLayer)
+                NotifyLayerChange(Nothing, myLayer)
             Else
-                NotifyClayerChange(myLayer)
+                NotifyLayerChange(myLayer)
             End If
         Catch ex As System.Exception
         End Try
@@ -220,16 +220,16 @@ Public Class LayersChangeNotifier
             Dim myLayer As LayerTableRecord = e.DBObject
             LogDebug(StringDecoder.GetString36())
             AddLayerTableRecord(myLayer)
-            NotifyClayerChange(myLayer)
+            NotifyLayerChange(myLayer)
         Catch ex As System.Exception
         End Try
     End Sub
 
-    Private Sub dbMyDoc_ObjectRemoved(sender As Object, e As ObjectEventArgs)
+    Private Sub dbMyDoc_ObjectUnappended(sender As Object, e As ObjectEventArgs)
         Try
             Dim myLayer As LayerTableRecord = e.DBObject
             LogDebug(StringDecoder.GetString37())
-            NotifyClayerChange(Nothing, myLayer)
+            NotifyLayerChange(Nothing, myLayer)
         Catch ex As System.Exception
         End Try
     End Sub
@@ -237,18 +237,18 @@ Public Class LayersChangeNotifier
     Private Sub myLayerTableRecord_Modified(sender As Object, e As System.EventArgs)
         'Doesn't matter if we get multiple events from the same layer table record. We get them into a collection
         LogDebug(StringDecoder.GetString38())
-        NotifyClayerChange(,, sender)
+        NotifyLayerChange(,, sender)
     End Sub
 
     Private Sub myLayerTableRecord_Reappended(sender As Object, e As System.EventArgs)
         LogDebug(StringDecoder.GetString39())
-        NotifyClayerChange(sender)
+        NotifyLayerChange(sender)
     End Sub
 
     Sub LogDebug(EventName As String)
     End Sub
 
-    Private Sub NotifyClayerChange(Optional AddedLayer As LayerTableRecord = Nothing,
+    Private Sub NotifyLayerChange(Optional AddedLayer As LayerTableRecord = Nothing,
                            Optional RemovedLayer As LayerTableRecord = Nothing,
                            Optional ModifiedLayer As LayerTableRecord = Nothing,
                            Optional ClayerChanged As Boolean = False)
@@ -273,7 +273,6 @@ Public Class LayersChangeNotifier
     End Sub
 
     Private Sub tiChangeNotifier_Tick(sender As System.Object, e As System.EventArgs)
-        Dim tr As Transaction
         Dim myLayer As LayerTableRecord
         Dim IDLayer As ObjectId
         ' While the system variable read here is nonzero, the tick returns at once and leaves the
@@ -286,8 +285,7 @@ Public Class LayersChangeNotifier
         RemoveHandler tiChangeNotifier.Tick, AddressOf tiChangeNotifier_Tick
         FreezeUnderlayingDoc()
         Try
-            tr = NewTrans()
-            Using tr
+            Using tr As Transaction = NewTrans()
                 'Verify LayersIDAdded and LayersIDRemoved, ensuring they didn't go back to their original state
                 For Each IDLayer In LayersIDRemoved
                     If IDLayer.IsErased Then
